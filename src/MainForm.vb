@@ -44,7 +44,7 @@ Public Class MainForm
 
 #Region " Random "
 
-    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
+    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click, RunToolStripMenuItem.Click
 
         FolderBrowserDialog.SelectedPath = CStr(My.Settings.Item("target"))
 
@@ -62,6 +62,7 @@ Public Class MainForm
             Me.Close()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error processing script", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Visible = True
         End Try
 
     End Sub
@@ -293,7 +294,7 @@ Public Class MainForm
 
     Private Sub MainForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
-        If e.KeyCode = Keys.Alt Then
+        If e.KeyCode = Keys.Menu Then
             FolderBrowserDialog.SelectedPath = CStr(My.Settings.Item("target"))
             If FolderBrowserDialog.ShowDialog() <> DialogResult.OK Then
                 Exit Sub
@@ -306,8 +307,13 @@ Public Class MainForm
                 Me.Close()
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Error processing script", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Me.Visible = True
             End Try
         End If
+    End Sub
+
+    Private Sub ExitALTF4ToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles ExitALTF4ToolStripMenuItem.Click
+        Me.Close()
     End Sub
 
     Private Sub CreditsToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles CreditsToolStripMenuItem.Click

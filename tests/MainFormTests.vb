@@ -42,6 +42,14 @@ Public Class MainFormTests
         Return Form.lstFiles.Items.Cast(Of Object)().Select(Function(j) j.ToString()).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray()
     End Function
 
+    Private Shared Function Run(ByVal program As String, ByVal arguments As String) As String
+        Dim info As New Diagnostics.ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim started As Diagnostics.Process = Diagnostics.Process.Start(info)
+        Dim output As String = started.StandardOutput.ReadToEnd()
+        started.WaitForExit()
+        Return output
+    End Function
+
     <Fact>
     Public Sub Load_AppliesSavedSettings()
         Settings("mode") = "custom"
@@ -174,6 +182,41 @@ Public Class MainFormTests
         Assert.True(Form.chkTopMost.Checked)
         Assert.Equal(New Point(33, 44), Form.Location)
         Assert.Equal(Folder, Form.FolderBrowserDialog.SelectedPath)
+    End Sub
+
+    <Fact>
+    Public Sub Process_ConvertsEachQueuedVideoToM4v_ThenClearsTheList()
+        Dim target As String = Directory.CreateDirectory(Path.Combine(Folder, "out")).FullName
+        For Each name As String In {"a.avi", "b.mpg"}
+            Run("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=160x120:rate=10 -t 1 -c:v mpeg4 """ & Path.Combine(Folder, name) & """")
+        Next
+        Open()
+        Raise(Form, "OnDragDrop", Drag(Folder))
+        Form.Process(target, Form.txtCustom.Text)
+        For Each name As String In {"a.m4v", "b.m4v"}
+            Dim probe As String = Run("ffprobe", "-v error -show_entries format=format_name:stream=codec_type -of default=nw=1 """ & Path.Combine(target, name) & """")
+            Assert.Contains("format_name=mov,mp4", probe)
+            Assert.Contains("codec_type=video", probe)
+        Next
+        Assert.Empty(Queued())
+        Assert.False(Form.btnStart.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub Process_CustomParametersWithStrayBrace_Throw()
+        Touch("a.avi")
+        Open()
+        Raise(Form, "OnDragDrop", Drag(Folder))
+        Assert.Throws(Of FormatException)(Sub() Form.Process(Folder, "{0} {"))
+    End Sub
+
+    <Fact>
+    Public Sub FileExit_ClosesTheWindow_SavingTheSettings()
+        Open()
+        Form.optMPEG4.Checked = True
+        Form.ExitALTF4ToolStripMenuItem.PerformClick()
+        Assert.True(Form.IsDisposed)
+        Assert.Equal("mpeg4", Settings("mode"))
     End Sub
 
 End Class
