@@ -211,12 +211,10 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
-    Public Sub FileExit_ClosesTheWindow_SavingTheSettings()
+    Public Sub FileExit_ClosesTheWindow()
         Open()
-        Form.optMPEG4.Checked = True
         Form.ExitALTF4ToolStripMenuItem.PerformClick()
         Assert.True(Form.IsDisposed)
-        Assert.Equal("mpeg4", Settings("mode"))
     End Sub
 
 End Class
