@@ -12,6 +12,13 @@ Public Class MainFormTests
         Settings.Reset()
     End Sub
 
+    ' The xunit runner starts a Task.Delay as the run ends. Under Mono, the first timer of a
+    ' process, started while the runtime shuts down, aborts it (SIGABRT); one started here first
+    ' keeps that from happening.
+    Shared Sub New()
+        Threading.Tasks.Task.Delay(1).Wait()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Form IsNot Nothing Then Form.Dispose()
         Directory.Delete(Folder, True)
@@ -202,12 +209,43 @@ Public Class MainFormTests
         Assert.False(Form.btnStart.Enabled)
     End Sub
 
-    <Fact>
-    Public Sub Process_CustomParametersWithStrayBrace_Throw()
-        Touch("a.avi")
+    ' Start, File > Run and the Alt key: the folder dialog, opened on the last target, is accepted
+    ' with OK, and so is the error message. Parameters that String.Format rejects bring the window
+    ' back; a preset converts the queue there and closes the window.
+    <Theory>
+    <InlineData("Start")>
+    <InlineData("File > Run")>
+    <InlineData("Alt")>
+    Public Sub StartRunOrAlt_ConvertsIntoTheChosenFolder_WindowReturnsAfterAnError(ByVal trigger As String)
+        Dim target As String = Directory.CreateDirectory(Path.Combine(Folder, "out")).FullName
+        Run("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=160x120:rate=10 -t 1 -c:v mpeg4 """ & Path.Combine(Folder, "a.avi") & """")
+        Settings("target") = target
         Open()
         Raise(Form, "OnDragDrop", Drag(Folder))
-        Assert.Throws(Of FormatException)(Sub() Form.Process(Folder, "{0} {"))
+        Dim convert As Action = Sub()
+                                    Select Case trigger
+                                        Case "Start" : Form.btnStart.PerformClick()
+                                        Case "File > Run" : Form.RunToolStripMenuItem.PerformClick()
+                                        Case "Alt" : Raise(Form, "OnKeyDown", New KeyEventArgs(Keys.Menu))
+                                    End Select
+                                End Sub
+        Using dialogs As New Timer With {.Interval = 100}
+            AddHandler dialogs.Tick, Sub()
+                                         For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToArray()
+                                             dialog.DialogResult = DialogResult.OK
+                                         Next
+                                     End Sub
+            dialogs.Start()
+            Form.optCustom.Checked = True
+            Form.txtCustom.Text = "{0} {"
+            convert()
+            Assert.True(Form.Visible)
+            Assert.Equal({"a.avi"}, Queued())
+            Form.optMPEG4.Checked = True
+            convert()
+        End Using
+        Assert.True(File.Exists(Path.Combine(target, "a.m4v")))
+        Assert.True(Form.IsDisposed)
     End Sub
 
     <Fact>
