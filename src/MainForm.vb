@@ -75,8 +75,7 @@ Public Class MainForm
         ' Resolved next to the running executable, not the working directory.
         Dim xodFile As String = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location), XOD_NAME)
         If Not System.IO.File.Exists(xodFile) Then
-            MessageBox.Show("XodConverter.exe not present at " + xodFile, "CLI missing", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Exit Sub
+            Throw New FileNotFoundException("XodConverter.exe not present at " + xodFile, xodFile)
         End If
 
 
@@ -89,6 +88,7 @@ Public Class MainForm
             ' Blocks the UI thread until the converter exits, so files convert strictly one after
             ' another in list order.
             info.WaitForExit()
+            info.Dispose()
 
 
         Next
