@@ -6,7 +6,7 @@ Public Class MainForm
 #Region " Declarations "
 
     Const SCRIPT_NAME As String = "EasyConv Script.bat"
-    Const XOD_NAME As String = "XodConverter.exe"
+    Const HANDBRAKE_NAME As String = "HandBrakeCLI.exe"
     Const TOPMOST_OPACITY As Single = 0.7F
 
     ''' <summary>
@@ -73,9 +73,9 @@ Public Class MainForm
 
         Dim scriptFile As String = Path.Combine(Path.GetTempPath(), SCRIPT_NAME)
         ' Resolved next to the running executable, not the working directory.
-        Dim xodFile As String = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location), XOD_NAME)
-        If Not System.IO.File.Exists(xodFile) Then
-            Throw New FileNotFoundException("XodConverter.exe not present at " + xodFile, xodFile)
+        Dim handBrakeFile As String = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location), HANDBRAKE_NAME)
+        If Not System.IO.File.Exists(handBrakeFile) Then
+            Throw New FileNotFoundException("HandBrakeCLI.exe not present at " + handBrakeFile, handBrakeFile)
         End If
 
 
@@ -84,7 +84,7 @@ Public Class MainForm
             Dim currentJob As Job = t
             ' Output goes to the target folder under the input's base name, e.g. "C:\in\clip.avi"
             ' with target "D:\out" gives "D:\out\clip.m4v".
-            Dim info = System.Diagnostics.Process.Start(xodFile, [String].Format([params], currentJob.Path, Path.Combine(target, Path.GetFileNameWithoutExtension(currentJob.Path))))
+            Dim info = System.Diagnostics.Process.Start(handBrakeFile, [String].Format([params], currentJob.Path, Path.Combine(target, Path.GetFileNameWithoutExtension(currentJob.Path))))
             ' Blocks the UI thread until the converter exits, so files convert strictly one after
             ' another in list order.
             info.WaitForExit()

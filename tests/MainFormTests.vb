@@ -195,7 +195,7 @@ Public Class MainFormTests
     Public Sub Process_ConvertsEachQueuedVideoToM4v_ThenClearsTheList()
         Dim target As String = Directory.CreateDirectory(Path.Combine(Folder, "out")).FullName
         For Each name As String In {"a.avi", "b.mpg"}
-            Run("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=160x120:rate=10 -t 1 -c:v mpeg4 """ & Path.Combine(Folder, name) & """")
+            Run("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=160x120:rate=25 -t 1 """ & Path.Combine(Folder, name) & """")
         Next
         Open()
         Raise(Form, "OnDragDrop", Drag(Folder))
@@ -218,7 +218,7 @@ Public Class MainFormTests
     <InlineData("Alt")>
     Public Sub StartRunOrAlt_ConvertsIntoTheChosenFolder_WindowReturnsAfterAnError(ByVal trigger As String)
         Dim target As String = Directory.CreateDirectory(Path.Combine(Folder, "out")).FullName
-        Run("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=160x120:rate=10 -t 1 -c:v mpeg4 """ & Path.Combine(Folder, "a.avi") & """")
+        Run("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=160x120:rate=25 -t 1 """ & Path.Combine(Folder, "a.avi") & """")
         Settings("target") = target
         Open()
         Raise(Form, "OnDragDrop", Drag(Folder))
