@@ -69,7 +69,7 @@ Public Class MainForm
 
 #End Region
 
-    Sub Process(ByVal target As String, ByVal [params] As String)
+    Sub Process(ByVal target As String, ByVal params As String)
 
         Dim scriptFile As String = Path.Combine(Path.GetTempPath(), SCRIPT_NAME)
         ' Resolved next to the running executable, not the working directory.
@@ -79,12 +79,11 @@ Public Class MainForm
         End If
 
 
-        For Each t As Job In lstFiles.Items
+        For Each currentJob As Job In lstFiles.Items
 
-            Dim currentJob As Job = t
             ' Output goes to the target folder under the input's base name, e.g. "C:\in\clip.avi"
             ' with target "D:\out" gives "D:\out\clip.m4v".
-            Dim info = System.Diagnostics.Process.Start(handBrakeFile, [String].Format([params], currentJob.Path, Path.Combine(target, Path.GetFileNameWithoutExtension(currentJob.Path))))
+            Dim info = System.Diagnostics.Process.Start(handBrakeFile, String.Format(params, currentJob.Path, Path.Combine(target, Path.GetFileNameWithoutExtension(currentJob.Path))))
             ' Blocks the UI thread until the converter exits, so files convert strictly one after
             ' another in list order.
             info.WaitForExit()
