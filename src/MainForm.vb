@@ -248,7 +248,7 @@ Public Class MainForm
         If e.KeyCode = Keys.Delete AndAlso lstFiles.SelectedItems.Count > 0 Then
             ' Selected items are copied first because removing from Items changes SelectedItems
             ' during the loop.
-            Dim tempList As Object() = DirectCast(Array.CreateInstance(GetType(Object), lstFiles.SelectedItems.Count), Object())
+            Dim tempList(lstFiles.SelectedItems.Count - 1) As Object
             lstFiles.SelectedItems.CopyTo(tempList, 0)
             For Each lstItem As Object In tempList
                 lstFiles.Items.Remove(lstItem)
