@@ -83,11 +83,11 @@ Public Class MainForm
 
             ' Output goes to the target folder under the input's base name, e.g. "C:\in\clip.avi"
             ' with target "D:\out" gives "D:\out\clip.m4v".
-            Dim info = System.Diagnostics.Process.Start(handBrakeFile, String.Format(params, currentJob.Path, Path.Combine(target, Path.GetFileNameWithoutExtension(currentJob.Path))))
+            Dim converter = System.Diagnostics.Process.Start(handBrakeFile, String.Format(params, currentJob.Path, Path.Combine(target, Path.GetFileNameWithoutExtension(currentJob.Path))))
             ' Blocks the UI thread until the converter exits, so files convert strictly one after
             ' another in list order.
-            info.WaitForExit()
-            info.Dispose()
+            converter.WaitForExit()
+            converter.Dispose()
 
 
         Next
@@ -155,8 +155,8 @@ Public Class MainForm
         If Directory.Exists(str) Then
             ' GetFiles returns only files directly in the folder, so a dropped folder adds its own
             ' videos but not those of subfolders.
-            For Each dir As String In Directory.GetFiles(str)
-                ScanPath(dir)
+            For Each filePath As String In Directory.GetFiles(str)
+                ScanPath(filePath)
             Next
         End If
 
@@ -174,8 +174,8 @@ Public Class MainForm
     Function HasFiles(ByVal str As String) As Boolean
 
         If Directory.Exists(str) Then
-            For Each dir As String In Directory.GetFiles(str)
-                If HasFiles(dir) Then Return True
+            For Each filePath As String In Directory.GetFiles(str)
+                If HasFiles(filePath) Then Return True
             Next
         End If
 
